@@ -1,0 +1,22 @@
+Imports Windows.ApplicationModel.Activation
+Imports Windows.UI.Xaml
+Imports Windows.UI.Xaml.Controls
+
+''' <summary>
+''' アプリケーション。起動時にMainPageを表示する。
+''' </summary>
+NotInheritable Class App
+    Inherits Application
+
+    Public Sub New()
+        Me.InitializeComponent()
+    End Sub
+
+    'アプリ起動時、ルートフレームを作成してMainPageに移動
+    Protected Overrides Sub OnLaunched(e As LaunchActivatedEventArgs)
+        Dim rootFrame As New Frame()
+        Window.Current.Content = rootFrame
+        rootFrame.Navigate(GetType(MainPage))
+        Window.Current.Activate()
+    End Sub
+End Class
