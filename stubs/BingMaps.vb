@@ -2,23 +2,25 @@
 Imports Windows.UI.Xaml
 
 Namespace Bing.Maps
-    Public Class Location
-        Public Sub New(latitude As Double, longitude As Double)
-            Me.Latitude = latitude
-            Me.Longitude = longitude
-        End Sub
 
-        Public ReadOnly Property Latitude As Double
-        Public ReadOnly Property Longitude As Double
-    End Class
+Public Class Location
+    Public Sub New(latitude As Double, longitude As Double)
+        Me.Latitude = latitude
+        Me.Longitude = longitude
+    End Sub
 
-    Public Class Map
-        Inherits UIElement
-        Public Property Center As Location
-        Public Property ZoomLevel As Double
+    Public ReadOnly Property Latitude As Double
+    Public ReadOnly Property Longitude As Double
+End Class
 
-        Friend Overrides Function Describe() As String
-            Return If(Center Is Nothing, "no centre", $"centre {Center.Latitude}, {Center.Longitude}") & $" zoom {ZoomLevel}"
-        End Function
-    End Class
+Public Class Map
+    Inherits UIElement
+    Public Property Center As Location
+    Public Property ZoomLevel As Double
+
+    Friend Overrides Function Describe() As String
+        Return If(Center Is Nothing, "no centre", $"centre {Center.Latitude}, {Center.Longitude}") & $" zoom {ZoomLevel}"
+    End Function
+End Class
+
 End Namespace

@@ -2,60 +2,62 @@
 Imports System.IO
 
 Namespace Windows.Storage
-    Public Enum CreationCollisionOption
-        OpenIfExists = 3
-    End Enum
 
-    Public Class KnownFolders
-        Public Shared ReadOnly Property PicturesLibrary As StorageFolder
-            Get
-                Return New StorageFolder With {.Path = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures, Environment.SpecialFolderOption.Create)}
-            End Get
-        End Property
-    End Class
+Public Enum CreationCollisionOption
+    OpenIfExists = 3
+End Enum
 
-    Public Class StorageFolder
-        Public Property Path As String
+Public Class KnownFolders
+    Public Shared ReadOnly Property PicturesLibrary As StorageFolder
+        Get
+            Return New StorageFolder With {.Path = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures, Environment.SpecialFolderOption.Create)}
+        End Get
+    End Property
+End Class
 
-        Public Function CreateFolderAsync(desiredName As String, options As CreationCollisionOption) As Task(Of StorageFolder)
-            Return Task.FromResult(New StorageFolder With {.Path = Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName})
-        End Function
+Public Class StorageFolder
+    Public Property Path As String
 
-        ' Fails when the file is already there.
-        Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
-            Dim file As New StorageFile With {.Path = IO.Path.Combine(Path, desiredName)}
-            IO.File.Open(file.Path, FileMode.CreateNew).Dispose()
-            Return Task.FromResult(file)
-        End Function
+    Public Function CreateFolderAsync(desiredName As String, options As CreationCollisionOption) As Task(Of StorageFolder)
+        Return Task.FromResult(New StorageFolder With {.Path = Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName})
+    End Function
 
-        ' Lists the files by name.
-        Public Function GetFilesAsync() As Task(Of IReadOnlyList(Of StorageFile))
-            Return Task.FromResult(Of IReadOnlyList(Of StorageFile))(Directory.GetFiles(Path).Order(StringComparer.Ordinal).Select(Function(f) New StorageFile With {.Path = f}).ToList())
-        End Function
-    End Class
+    ' Fails when the file is already there.
+    Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
+        Dim file As New StorageFile With {.Path = IO.Path.Combine(Path, desiredName)}
+        IO.File.Open(file.Path, FileMode.CreateNew).Dispose()
+        Return Task.FromResult(file)
+    End Function
 
-    Public Interface IStorageFile
-        Function OpenReadAsync() As Task(Of FileStream)
-        Function DeleteAsync() As Task
-    End Interface
+    ' Lists the files by name.
+    Public Function GetFilesAsync() As Task(Of IReadOnlyList(Of StorageFile))
+        Return Task.FromResult(Of IReadOnlyList(Of StorageFile))(Directory.GetFiles(Path).Order(StringComparer.Ordinal).Select(Function(f) New StorageFile With {.Path = f}).ToList())
+    End Function
+End Class
 
-    Public Class StorageFile
-        Implements IStorageFile
-        Public Property Path As String
+Public Interface IStorageFile
+    Function OpenReadAsync() As Task(Of FileStream)
+    Function DeleteAsync() As Task
+End Interface
 
-        Public ReadOnly Property Name As String
-            Get
-                Return IO.Path.GetFileName(Path)
-            End Get
-        End Property
+Public Class StorageFile
+    Implements IStorageFile
+    Public Property Path As String
 
-        Public Function OpenReadAsync() As Task(Of FileStream) Implements IStorageFile.OpenReadAsync
-            Return Task.FromResult(File.OpenRead(Path))
-        End Function
+    Public ReadOnly Property Name As String
+        Get
+            Return IO.Path.GetFileName(Path)
+        End Get
+    End Property
 
-        Public Function DeleteAsync() As Task Implements IStorageFile.DeleteAsync
-            File.Delete(Path)
-            Return Task.CompletedTask
-        End Function
-    End Class
+    Public Function OpenReadAsync() As Task(Of FileStream) Implements IStorageFile.OpenReadAsync
+        Return Task.FromResult(File.OpenRead(Path))
+    End Function
+
+    Public Function DeleteAsync() As Task Implements IStorageFile.DeleteAsync
+        File.Delete(Path)
+        Return Task.CompletedTask
+    End Function
+End Class
+
 End Namespace

@@ -2,15 +2,17 @@
 Imports Windows.UI.Xaml
 
 Namespace WinRTXamlToolkit.Controls
-    Public Class CountdownControl
-        Inherits UIElement
-        Public Event CountdownComplete(sender As Object, e As RoutedEventArgs)
 
-        ' Setting Seconds starts the countdown; CountdownComplete comes at zero.
-        Public WriteOnly Property Seconds As Integer
-            Set(value As Integer)
-                Window.Current.Later(value, Sub() RaiseEvent CountdownComplete(Me, New RoutedEventArgs))
-            End Set
-        End Property
-    End Class
+Public Class CountdownControl
+    Inherits UIElement
+    Public Event CountdownComplete(sender As Object, e As RoutedEventArgs)
+
+    ' Setting Seconds starts the countdown; CountdownComplete comes at zero.
+    Public WriteOnly Property Seconds As Integer
+        Set(value As Integer)
+            Window.Current.Later(value, Sub() RaiseEvent CountdownComplete(Me, New RoutedEventArgs))
+        End Set
+    End Property
+End Class
+
 End Namespace
