@@ -39,6 +39,15 @@ Public NotInheritable Class MainPage
     Public Sub New()
         Me.InitializeComponent()
     End Sub
+    'ページ表示時、カメラプレビュー開始、GPS情報取得開始、サムネール表示
+    Protected Overrides Async Sub OnNavigatedTo(e As NavigationEventArgs)
+        Await myMediaCapture.InitializeAsync()
+        CaptureElement1.Source = myMediaCapture
+        Await myMediaCapture.StartPreviewAsync()
+        myGeolocator = New Geolocator()
+        AddHandler myGeolocator.PositionChanged, AddressOf myGeolocator_PositionChanged
+        AddPhoto()
+    End Sub
     'GPS情報取得
     Private Sub myGeolocator_PositionChanged(sender As Geolocator, args As PositionChangedEventArgs)
         Dim coordinate As Geocoordinate = args.Position.Coordinate
@@ -70,6 +79,7 @@ Public NotInheritable Class MainPage
         ' IsLooping is False, so rewinding here makes the next Play start from the beginning.
         MediaElement1.Position = nowTimeSpan
         GridView1.Items.Clear()
+        no = 0
         AddPhoto()
     End Sub
 
@@ -100,12 +110,18 @@ Public NotInheritable Class MainPage
         Dim outputFolder = Await photosFolder.CreateFolderAsync("MemoryImage", CreationCollisionOption.OpenIfExists)
         Dim photoFiles = Await outputFolder.GetFilesAsync()
         myPictureFiles = photoFiles
-        Dim saveBmp As New BitmapImage
-        ' Every file is loaded into the same BitmapImage, so Image1 ends up showing only the last
-        ' file in the listing.
         For Each photoFile In photoFiles
+            Dim saveBmp As New BitmapImage
             saveBmp.SetSource(Await photoFile.OpenReadAsync())
             Image1.Source = saveBmp
+            'サムネールと削除ボタンを追加
+            Dim deleteButton As New Button With {.Content = "削除", .Tag = no}
+            AddHandler deleteButton.Click, AddressOf DeleteButton_Click
+            Dim thumbnailPanel As New StackPanel
+            thumbnailPanel.Children.Add(New Image With {.Source = saveBmp})
+            thumbnailPanel.Children.Add(deleteButton)
+            GridView1.Items.Add(thumbnailPanel)
+            no += 1
         Next
         positionButton.IsEnabled = True
         'バックボタン表示

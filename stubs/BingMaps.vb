@@ -1,4 +1,4 @@
-' Stand-in for the Bing Maps control: the map keeps its centre and zoom level, and the screen shows them.
+' Stand-in for the Bing Maps control: the map keeps its centre and zoom level.
 Imports Windows.UI.Xaml
 
 Namespace Bing.Maps

@@ -15,9 +15,23 @@ End Namespace
 
 Namespace Windows.Media.Capture
 
-' The camera sees nothing here: each photo is a black frame, encoded as the properties say.
+' The camera sees nothing: each photo is a black frame.
 Public Class MediaCapture
+    Private initialized As Boolean
+    Friend Previewing As Boolean
+
+    Public Function InitializeAsync() As Task
+        initialized = True
+        Return Task.CompletedTask
+    End Function
+
+    Public Function StartPreviewAsync() As Task
+        Previewing = initialized
+        Return Task.CompletedTask
+    End Function
+
     Public Function CapturePhotoToStorageFileAsync(type As ImageEncodingProperties, file As StorageFile) As Task
+        If Not initialized Then Throw New InvalidOperationException("InitializeAsync has not been called.")
         Using bitmap As New SKBitmap(type.Width, type.Height), stream = IO.File.Create(file.Path)
             bitmap.Erase(SKColors.Black)
             bitmap.Encode(stream, [Enum].Parse(Of SKEncodedImageFormat)(type.Subtype, True), 90)
@@ -31,7 +45,17 @@ End Namespace
 Namespace Windows.Devices.Geolocation
 
 Public Class Geolocator
+    Friend Shared ReadOnly All As New List(Of Geolocator)
     Public Event PositionChanged(sender As Geolocator, args As PositionChangedEventArgs)
+
+    Public Sub New()
+        All.Add(Me)
+    End Sub
+
+    Friend Sub Report(latitude As Double, longitude As Double)
+        Dim coordinate As New Geocoordinate With {.Latitude = latitude, .Longitude = longitude}
+        RaiseEvent PositionChanged(Me, New PositionChangedEventArgs With {.Position = New Geoposition With {.Coordinate = coordinate}})
+    End Sub
 End Class
 
 Public Class PositionChangedEventArgs

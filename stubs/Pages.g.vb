@@ -1,5 +1,4 @@
-' Stand-in for what the XAML compiler generates from the .xaml files: a member for each x:Name,
-' InitializeComponent, and App's Main. Compiled into Memories.
+' Stand-in for what the XAML compiler generates: members for x:Name, InitializeComponent, App's Main.
 Imports Windows.UI.Xaml
 Imports Windows.UI.Xaml.Controls
 

@@ -22,14 +22,12 @@ Public Class StorageFolder
         Return Task.FromResult(New StorageFolder With {.Path = Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName})
     End Function
 
-    ' Fails when the file is already there.
     Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
         Dim file As New StorageFile With {.Path = IO.Path.Combine(Path, desiredName)}
         IO.File.Open(file.Path, FileMode.CreateNew).Dispose()
         Return Task.FromResult(file)
     End Function
 
-    ' Lists the files by name.
     Public Function GetFilesAsync() As Task(Of IReadOnlyList(Of StorageFile))
         Return Task.FromResult(Of IReadOnlyList(Of StorageFile))(Directory.GetFiles(Path).Order(StringComparer.Ordinal).Select(Function(f) New StorageFile With {.Path = f}).ToList())
     End Function

@@ -1,12 +1,13 @@
-' Stand-in for Windows and its XAML host (Windows.UI.Xaml): Application.Start launches the app,
-' reads typed commands and prints the screen; LoadComponent reads a page's XAML.
-Imports System.Collections.ObjectModel
+' Stand-in for Windows' XAML host and controls: Application.Start launches the app, runs typed commands
+' and prints the screen; LoadComponent reads a page's XAML.
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Threading
+Imports Windows.Devices.Geolocation
 Imports Windows.ApplicationModel.Activation
+Imports Windows.Media.Capture
 Imports Windows.UI.Xaml.Controls
 Imports Windows.UI.Xaml.Media.Imaging
 Imports Windows.UI.Xaml.Navigation
@@ -31,7 +32,7 @@ End Class
 Public Class UIElement
     Public Property Visibility As Visibility
 
-    ' What the screen shows of the element.
+    ' What the screen shows.
     Friend Overridable Function Describe() As String
         Return ""
     End Function
@@ -40,7 +41,7 @@ End Class
 Public Class Window
     Public Shared Property Current As Window
     Public Property Content As UIElement
-    ' The UI thread's queue, run in order of time.
+    ' The UI thread's queue.
     Friend ReadOnly Work As New List(Of (Due As DateTime, Run As Action))
 
     Public Sub Activate()
@@ -48,15 +49,6 @@ Public Class Window
 
     Friend Sub Later(seconds As Double, run As Action)
         Work.Add((DateTime.Now.AddSeconds(seconds), run))
-    End Sub
-End Class
-
-' What the app posts to the UI thread, an Async Sub's error among it, joins the queue.
-Friend Class UIThread
-    Inherits SynchronizationContext
-
-    Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-        Window.Current.Later(0, Sub() d(state))
     End Sub
 End Class
 
@@ -70,39 +62,43 @@ Public Class Application
     Protected Overridable Sub OnLaunched(args As LaunchActivatedEventArgs)
     End Sub
 
-    ' Launches the app and runs each typed command; after each, runs the queue and prints the screen.
     Public Shared Sub Start(callback As Action(Of Object))
         Directory.SetCurrentDirectory(AppContext.BaseDirectory)
         Window.Current = New Window
-        SynchronizationContext.SetSynchronizationContext(New UIThread)
+        Geolocator.All.Clear()
         callback(Nothing)
         Current.OnLaunched(New LaunchActivatedEventArgs)
         Dim line = ""
         Do
             Dim words = line.Split(" "c, StringSplitOptions.RemoveEmptyEntries)
-            If words.Length > 0 Then Command(words, Shown().FirstOrDefault(Function(pair) pair.Key = words(0)).Value)
+            If words.Length > 0 Then Command(words, Shown.FirstOrDefault(Function(pair) pair.Key = words(0)).Value)
             Do While Window.Current.Work.Count > 0
                 Dim first = Window.Current.Work.OrderBy(Function(work) work.Due).First()
                 Window.Current.Work.Remove(first)
                 Thread.Sleep(TimeSpan.FromTicks(Math.Max(0, (first.Due - DateTime.Now).Ticks)))
                 first.Run()
             Loop
-            Console.WriteLine("-- " & Root().GetType().Name)
-            For Each pair In Shown()
+            Console.WriteLine("-- " & Root.GetType().Name)
+            For Each pair In Shown
                 Console.WriteLine(pair.Key & ": " & pair.Value.Describe())
             Next
             line = Console.ReadLine()
         Loop Until line Is Nothing
     End Sub
 
-    ' "shutterButton" clicks that button if it is enabled, "GridView1 2" chooses item 2.
+    ' "shutterButton" clicks that button if it is enabled, "GridView1 2" chooses item 2, "GridView1 2 削除"
+    ' clicks the button 削除 in item 2, "location 35.68 139.76" reports that position to every Geolocator.
     Private Shared Sub Command(words As String(), element As Object)
-        If element Is Nothing Then
+        If words(0) = "location" Then
+            Geolocator.All.ForEach(Sub(locator) locator.Report(Val(words(1)), Val(words(2))))
+        ElseIf element Is Nothing Then
             Console.WriteLine(words(0) & " is not on the screen")
         ElseIf words.Length = 1 AndAlso element.IsEnabled Then
             CType(element, Button).OnClick()
         ElseIf words.Length = 2 AndAlso words(1) < element.Items.Count Then
             CType(element, GridView).Choose(words(1))
+        ElseIf words.Length = 3 Then
+            CType(element.Items(CInt(words(1))).Children, List(Of UIElement)).OfType(Of Button).First(Function(b) b.Content = words(2)).OnClick()
         End If
     End Sub
 
@@ -110,12 +106,11 @@ Public Class Application
         Return CType(Window.Current.Content, Frame).Content
     End Function
 
-    ' The page's visible named elements.
     Private Shared Function Shown() As IEnumerable(Of KeyValuePair(Of String, UIElement))
-        Return Root().Named.Where(Function(pair) pair.Value.Visibility = Visibility.Visible)
+        Return Root.Named.Where(Function(pair) pair.Value.Visibility = Visibility.Visible)
     End Function
 
-    ' Makes each element that has an x:Name, sets its plain attributes and the page's member of that name.
+    ' Makes each element that has an x:Name, with its plain attributes, for the page's member of that name.
     Public Shared Sub LoadComponent(component As Object, resourceLocator As Uri)
         Dim x As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
         Dim xaml = XDocument.Load(resourceLocator.AbsolutePath.TrimStart("/"c))
@@ -155,7 +150,7 @@ End Class
 
 Public Class Page
     Inherits UIElement
-    ' The elements that LoadComponent made for the page's x:Name attributes, in the file's order.
+    ' The elements that LoadComponent made, by x:Name.
     Friend ReadOnly Named As New Dictionary(Of String, UIElement)
 
     Protected Friend Overridable Sub OnNavigatedTo(e As NavigationEventArgs)
@@ -172,7 +167,6 @@ Public Class Frame
         Return True
     End Function
 
-    ' The page that the frame shows, and its named elements.
     Friend Overrides Function Describe() As String
         Return Content.GetType().Name & String.Concat(Content.Named.Select(Function(pair) $"{vbLf}    {pair.Key}: {pair.Value.Describe()}"))
     End Function
@@ -214,14 +208,9 @@ End Class
 
 Public Class GridView
     Inherits UIElement
-    Public ReadOnly Property Items As New ObservableCollection(Of Object)
+    Public ReadOnly Property Items As New List(Of Object)
     Public Property SelectedIndex As Integer = -1
     Public Event SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-
-    Public Sub New()
-        ' Emptying the items clears the selection.
-        AddHandler Items.CollectionChanged, Sub() If Items.Count = 0 Then SelectedIndex = -1
-    End Sub
 
     Friend Sub Choose(index As Integer)
         SelectedIndex = index
@@ -239,7 +228,7 @@ Public Class MediaElement
     Public Property Position As TimeSpan
     Public Event MediaEnded(sender As Object, e As RoutedEventArgs)
 
-    ' The video ends at once when its file is in the app folder.
+    ' Ends at once if the file is there.
     Public Sub Play()
         If File.Exists(Source?.OriginalString) Then Window.Current.Later(0, Sub() RaiseEvent MediaEnded(Me, New RoutedEventArgs))
     End Sub
@@ -247,6 +236,20 @@ End Class
 
 Public Class CaptureElement
     Inherits UIElement
+    Public Property Source As MediaCapture
+
+    Friend Overrides Function Describe() As String
+        Return If(Source?.Previewing, "preview running", "no preview")
+    End Function
+End Class
+
+Public Class StackPanel
+    Inherits UIElement
+    Public ReadOnly Property Children As New List(Of UIElement)
+
+    Friend Overrides Function Describe() As String
+        Return String.Join(" ", Children.Select(Function(child) child.Describe()))
+    End Function
 End Class
 
 End Namespace
@@ -256,7 +259,6 @@ Namespace Windows.UI.Xaml.Media.Imaging
 Public Class BitmapImage
     Friend File As String
 
-    ' Reads the photo and remembers which file it came from.
     Public Sub SetSource(streamSource As FileStream)
         Using streamSource
             streamSource.CopyTo(Stream.Null)

@@ -3,16 +3,21 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Each test starts the app through its entry point, with a new home folder, and types commands at it.
+' Each test starts the app through its entry point, in a new home folder, and types commands at it.
 Public Class AppTests
     Private ReadOnly home As String = Directory.CreateTempSubdirectory().FullName
+    Private ReadOnly folder As String = Path.Combine(home, "Pictures", "MemoryImage")
     Private printed As String
 
-    ' Returns the last screen; printed holds all that the app printed.
-    Private Function Run(commands As String) As String
+    ' Seeds the photos and returns the last screen; printed holds all that was printed.
+    Private Function Run(commands As String, ParamArray photos As String()) As String
+        Directory.CreateDirectory(folder)
+        For Each photo In photos
+            File.Create(Path.Combine(folder, photo)).Dispose()
+        Next
         Environment.SetEnvironmentVariable("HOME", home)
         Dim output As New StringWriter
-        Console.SetIn(New StringReader(commands))
+        Console.SetIn(New StringReader(commands.Replace(";", vbLf)))
         Console.SetOut(output)
         App.Main()
         printed = output.ToString()
@@ -25,5 +30,51 @@ Public Class AppTests
         Assert.StartsWith("-- MainPage" & vbLf & "shutterButton: enabled" & vbLf, screen)
         Assert.DoesNotContain("myFrame", screen)
         Assert.DoesNotContain("CountdownControl1", screen)
+    End Sub
+
+    <Fact>
+    Public Sub OpenShowsThumbnailsTheLaterPhotoAndThePreview()
+        Dim screen = Run("", "b.jpg", "a.jpg")
+        Assert.Contains("CaptureElement1: preview running", screen)
+        Assert.Contains("Image1: b.jpg", screen)
+        Assert.Contains("GridView1: 2 items", screen)
+    End Sub
+
+    <Fact>
+    Public Sub ShutterSavesAPhotoNamedWithThePosition()
+        Dim screen = Run("location 35.68 139.76;shutterButton", "1.jpg")
+        Dim photo = Path.GetFileName(Directory.GetFiles(folder, "2*").Single())
+        Assert.EndsWith("-35.68-139.76.jpg", photo)
+        Assert.Contains("messageTextBlock: ピクチャライブラリのMemoryImageフォルダに保存しました。", screen)
+        Assert.Contains("Image1: " & photo, screen)
+        Assert.Contains($"1: {photo} 削除 enabled 1", screen)
+    End Sub
+
+    <Fact>
+    Public Sub ChooseShowsThatPhoto()
+        Assert.Contains("Image1: a.jpg", Run("GridView1 0", "a.jpg", "b.jpg"))
+    End Sub
+
+    <Theory>
+    <InlineData("0秒-35.68-139.76.jpg", "centre 35.68, 139.76 zoom 15")>
+    <InlineData("0秒--33.86--70.6.jpg", "centre -33.86, -70.6 zoom 15")>
+    <InlineData("0秒--.jpg", "no centre")>
+    Public Sub PositionShowsWhereThePhotoWasTaken(photo As String, map As String)
+        Assert.Contains("myFrame: BingMapsShowPage" & vbLf & "    myMap: " & map, Run("GridView1 0;positionButton", photo))
+    End Sub
+
+    <Fact>
+    Public Sub BackHidesTheMap()
+        Dim screen = Run("GridView1 0;positionButton;backButton", "a.jpg")
+        Assert.DoesNotContain("myFrame", screen)
+        Assert.Contains("GridView1: 1 items", screen)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRemovesTheFileAndRenumbersTheThumbnails()
+        Dim screen = Run("GridView1 1 削除", "a.jpg", "b.jpg", "c.jpg")
+        Assert.False(File.Exists(Path.Combine(folder, "b.jpg")))
+        Assert.Contains("dialog: 削除しました。", printed)
+        Assert.EndsWith($"2 items, selected -1{vbLf}    0: a.jpg 削除 enabled 0{vbLf}    1: c.jpg 削除 enabled 1{vbLf}", screen)
     End Sub
 End Class
