@@ -2,9 +2,6 @@ Imports Windows.ApplicationModel.Activation
 Imports Windows.UI.Xaml
 Imports Windows.UI.Xaml.Controls
 
-''' <summary>
-''' アプリケーション。起動時にMainPageを表示する。
-''' </summary>
 NotInheritable Class App
     Inherits Application
 
@@ -12,7 +9,7 @@ NotInheritable Class App
         Me.InitializeComponent()
     End Sub
 
-    'アプリ起動時、ルートフレームを作成してMainPageに移動
+    'ルートフレームを作成してMainPageに移動
     Protected Overrides Sub OnLaunched(e As LaunchActivatedEventArgs)
         Dim rootFrame As New Frame()
         Window.Current.Content = rootFrame

@@ -14,11 +14,11 @@ Public NotInheritable Class BingMapsShowPage
         Me.InitializeComponent()
     End Sub
 
-    '選択された写真のファイル名(日時-緯度-経度.jpg)から撮影場所を取得し、地図の中心にする
+    '選択された写真のファイル名から撮影場所を取得し、地図の中心にする
     Protected Overrides Sub OnNavigatedTo(e As NavigationEventArgs)
         Dim SelectPicture As StorageFile = e.Parameter
         Dim position = Regex.Match(SelectPicture.Name, "秒-(-?[^-]+)-(-?[^-]+)\.jpg$")
-        '位置情報なしで保存された写真の場合、地図はそのまま
+        '位置情報なしの写真の場合、地図はそのまま
         If position.Success Then
             myMap.Center = New Location(position.Groups(1).Value, position.Groups(2).Value)
             myMap.ZoomLevel = 15

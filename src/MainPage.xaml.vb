@@ -39,7 +39,7 @@ Public NotInheritable Class MainPage
     Public Sub New()
         Me.InitializeComponent()
     End Sub
-    'ページ表示時、カメラプレビュー開始、GPS情報取得開始、サムネール表示
+    'カメラプレビュー、GPS、サムネール表示開始
     Protected Overrides Async Sub OnNavigatedTo(e As NavigationEventArgs)
         Await myMediaCapture.InitializeAsync()
         CaptureElement1.Source = myMediaCapture

@@ -4,13 +4,12 @@ Imports Windows.UI.Xaml
 Namespace Bing.Maps
 
 Public Class Location
+    Friend ReadOnly Latitude, Longitude As Double
+
     Public Sub New(latitude As Double, longitude As Double)
         Me.Latitude = latitude
         Me.Longitude = longitude
     End Sub
-
-    Public ReadOnly Property Latitude As Double
-    Public ReadOnly Property Longitude As Double
 End Class
 
 Public Class Map

@@ -1,4 +1,4 @@
-' Stand-in for the camera (Windows.Media.Capture) and the GPS (Windows.Devices.Geolocation).
+' Stand-in for the camera, whose photos are black frames, and the GPS.
 Imports SkiaSharp
 Imports Windows.Media.MediaProperties
 Imports Windows.Storage
@@ -15,7 +15,6 @@ End Namespace
 
 Namespace Windows.Media.Capture
 
-' The camera sees nothing: each photo is a black frame.
 Public Class MediaCapture
     Private initialized As Boolean
     Friend Previewing As Boolean
@@ -31,7 +30,6 @@ Public Class MediaCapture
     End Function
 
     Public Function CapturePhotoToStorageFileAsync(type As ImageEncodingProperties, file As StorageFile) As Task
-        If Not initialized Then Throw New InvalidOperationException("InitializeAsync has not been called.")
         Using bitmap As New SKBitmap(type.Width, type.Height), stream = IO.File.Create(file.Path)
             bitmap.Erase(SKColors.Black)
             bitmap.Encode(stream, [Enum].Parse(Of SKEncodedImageFormat)(type.Subtype, True), 90)

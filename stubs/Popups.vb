@@ -1,4 +1,4 @@
-' Stand-in for Windows.UI.Popups: a dialog prints its text and is closed at once.
+' Stand-in for Windows.UI.Popups: a dialog prints its text.
 Namespace Windows.UI.Popups
 
 Public Class MessageDialog

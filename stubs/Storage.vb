@@ -23,13 +23,13 @@ Public Class StorageFolder
     End Function
 
     Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
-        Dim file As New StorageFile With {.Path = IO.Path.Combine(Path, desiredName)}
+        Dim file As New StorageFile(IO.Path.Combine(Path, desiredName))
         IO.File.Open(file.Path, FileMode.CreateNew).Dispose()
         Return Task.FromResult(file)
     End Function
 
-    Public Function GetFilesAsync() As Task(Of IReadOnlyList(Of StorageFile))
-        Return Task.FromResult(Of IReadOnlyList(Of StorageFile))(Directory.GetFiles(Path).Order(StringComparer.Ordinal).Select(Function(f) New StorageFile With {.Path = f}).ToList())
+    Public Function GetFilesAsync() As Task(Of List(Of StorageFile))
+        Return Task.FromResult(Directory.GetFiles(Path).Order(StringComparer.Ordinal).Select(Function(f) New StorageFile(f)).ToList())
     End Function
 End Class
 
@@ -40,13 +40,12 @@ End Interface
 
 Public Class StorageFile
     Implements IStorageFile
-    Public Property Path As String
+    Public ReadOnly Path, Name As String
 
-    Public ReadOnly Property Name As String
-        Get
-            Return IO.Path.GetFileName(Path)
-        End Get
-    End Property
+    Friend Sub New(path As String)
+        Me.Path = path
+        Name = IO.Path.GetFileName(path)
+    End Sub
 
     Public Function OpenReadAsync() As Task(Of FileStream) Implements IStorageFile.OpenReadAsync
         Return Task.FromResult(File.OpenRead(Path))

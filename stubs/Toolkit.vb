@@ -1,4 +1,4 @@
-' Stand-in for WinRTXamlToolkit's CountdownControl: counts down in real seconds.
+' Stand-in for WinRTXamlToolkit's CountdownControl: setting Seconds starts it, in real seconds.
 Imports Windows.UI.Xaml
 
 Namespace WinRTXamlToolkit.Controls
@@ -7,7 +7,6 @@ Public Class CountdownControl
     Inherits UIElement
     Public Event CountdownComplete(sender As Object, e As RoutedEventArgs)
 
-    ' Setting Seconds starts the countdown; CountdownComplete comes at zero.
     Public WriteOnly Property Seconds As Integer
         Set(value As Integer)
             Window.Current.Later(value, Sub() RaiseEvent CountdownComplete(Me, New RoutedEventArgs))

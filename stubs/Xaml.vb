@@ -1,5 +1,4 @@
-' Stand-in for Windows' XAML host and controls: Application.Start launches the app, runs typed commands
-' and prints the screen; LoadComponent reads a page's XAML.
+' Stand-in for Windows' XAML host and controls: Application.Start runs typed commands and prints the screen.
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
@@ -72,10 +71,11 @@ Public Class Application
         Do
             Dim words = line.Split(" "c, StringSplitOptions.RemoveEmptyEntries)
             If words.Length > 0 Then Command(words, Shown.FirstOrDefault(Function(pair) pair.Key = words(0)).Value)
-            Do While Window.Current.Work.Count > 0
-                Dim first = Window.Current.Work.OrderBy(Function(work) work.Due).First()
-                Window.Current.Work.Remove(first)
-                Thread.Sleep(TimeSpan.FromTicks(Math.Max(0, (first.Due - DateTime.Now).Ticks)))
+            Dim queue = Window.Current.Work
+            Do While queue.Count > 0
+                Dim first = queue.OrderBy(Function(work) work.Due).First()
+                queue.Remove(first)
+                Thread.Sleep(Math.Max(0, (first.Due - DateTime.Now).TotalMilliseconds))
                 first.Run()
             Loop
             Console.WriteLine("-- " & Root.GetType().Name)
@@ -86,8 +86,7 @@ Public Class Application
         Loop Until line Is Nothing
     End Sub
 
-    ' "shutterButton" clicks that button if it is enabled, "GridView1 2" chooses item 2, "GridView1 2 削除"
-    ' clicks the button 削除 in item 2, "location 35.68 139.76" reports that position to every Geolocator.
+    ' The commands that README lists.
     Private Shared Sub Command(words As String(), element As Object)
         If words(0) = "location" Then
             Geolocator.All.ForEach(Sub(locator) locator.Report(Val(words(1)), Val(words(2))))
@@ -110,13 +109,12 @@ Public Class Application
         Return Root.Named.Where(Function(pair) pair.Value.Visibility = Visibility.Visible)
     End Function
 
-    ' Makes each element that has an x:Name, with its plain attributes, for the page's member of that name.
+    ' Makes the elements that have an x:Name, with their plain attributes.
     Public Shared Sub LoadComponent(component As Object, resourceLocator As Uri)
         Dim x As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
         Dim xaml = XDocument.Load(resourceLocator.AbsolutePath.TrimStart("/"c))
-        Dim keys = XDocument.Load("App.xaml").Descendants().Select(Function(e) CStr(e.Attribute(x + "Key"))).Append("ApplicationPageBackgroundThemeBrush")
-        For Each resource In xaml.Descendants().Attributes().Select(Function(a) Regex.Match(a.Value, "^\{StaticResource (\w+)\}$").Groups(1).Value)
-            If resource <> "" AndAlso Not keys.Contains(resource) Then Throw New Exception("Cannot find a Resource with the Name/Key " & resource)
+        For Each key In Regex.Matches(xaml.ToString(), "\{StaticResource (\w+)\}").Select(Function(m) m.Groups(1).Value).Except({"ApplicationPageBackgroundThemeBrush"})
+            If Not File.ReadAllText("App.xaml").Contains($"x:Key=""{key}""") Then Throw New Exception("Cannot find a Resource with the Name/Key " & key)
         Next
         For Each element In xaml.Descendants().Where(Function(e) e.Attribute(x + "Name") IsNot Nothing)
             Dim space = element.Name.NamespaceName
@@ -150,7 +148,6 @@ End Class
 
 Public Class Page
     Inherits UIElement
-    ' The elements that LoadComponent made, by x:Name.
     Friend ReadOnly Named As New Dictionary(Of String, UIElement)
 
     Protected Friend Overridable Sub OnNavigatedTo(e As NavigationEventArgs)
@@ -161,11 +158,10 @@ Public Class Frame
     Inherits UIElement
     Friend Content As Page
 
-    Public Function Navigate(sourcePageType As Type, Optional parameter As Object = Nothing) As Boolean
+    Public Sub Navigate(sourcePageType As Type, Optional parameter As Object = Nothing)
         Content = Activator.CreateInstance(sourcePageType)
         Content.OnNavigatedTo(New NavigationEventArgs With {.Parameter = parameter})
-        Return True
-    End Function
+    End Sub
 
     Friend Overrides Function Describe() As String
         Return Content.GetType().Name & String.Concat(Content.Named.Select(Function(pair) $"{vbLf}    {pair.Key}: {pair.Value.Describe()}"))
@@ -184,7 +180,7 @@ Public Class Button
     End Sub
 
     Friend Overrides Function Describe() As String
-        Return $"{Content} {If(IsEnabled, "enabled", "disabled")} {Tag}".Trim()
+        Return If(IsEnabled, "enabled", "disabled")
     End Function
 End Class
 
@@ -218,7 +214,7 @@ Public Class GridView
     End Sub
 
     Friend Overrides Function Describe() As String
-        Return $"{Items.Count} items, selected {SelectedIndex}" & String.Concat(Items.Select(Function(item, i) $"{vbLf}    {i}: {CType(item, UIElement).Describe()}"))
+        Return $"{Items.Count} items, selected {SelectedIndex}"
     End Function
 End Class
 
@@ -246,10 +242,6 @@ End Class
 Public Class StackPanel
     Inherits UIElement
     Public ReadOnly Property Children As New List(Of UIElement)
-
-    Friend Overrides Function Describe() As String
-        Return String.Join(" ", Children.Select(Function(child) child.Describe()))
-    End Function
 End Class
 
 End Namespace

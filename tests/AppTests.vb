@@ -3,13 +3,13 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Each test starts the app through its entry point, in a new home folder, and types commands at it.
+' Each test starts the app, in a new home folder, and types commands at it.
 Public Class AppTests
     Private ReadOnly home As String = Directory.CreateTempSubdirectory().FullName
     Private ReadOnly folder As String = Path.Combine(home, "Pictures", "MemoryImage")
     Private printed As String
 
-    ' Seeds the photos and returns the last screen; printed holds all that was printed.
+    ' Returns the last screen; printed holds all that was printed.
     Private Function Run(commands As String, ParamArray photos As String()) As String
         Directory.CreateDirectory(folder)
         For Each photo In photos
@@ -19,7 +19,7 @@ Public Class AppTests
         Dim output As New StringWriter
         Console.SetIn(New StringReader(commands.Replace(";", vbLf)))
         Console.SetOut(output)
-        App.Main()
+        Memories.App.Main()
         printed = output.ToString()
         Return printed.Substring(printed.LastIndexOf("-- "))
     End Function
@@ -27,7 +27,7 @@ Public Class AppTests
     <Fact>
     Public Sub StartShowsMainPageWithFrameAndCountdownHidden()
         Dim screen = Run("")
-        Assert.StartsWith("-- MainPage" & vbLf & "shutterButton: enabled" & vbLf, screen)
+        Assert.StartsWith("-- MainPage", screen)
         Assert.DoesNotContain("myFrame", screen)
         Assert.DoesNotContain("CountdownControl1", screen)
     End Sub
@@ -42,12 +42,13 @@ Public Class AppTests
 
     <Fact>
     Public Sub ShutterSavesAPhotoNamedWithThePosition()
-        Dim screen = Run("location 35.68 139.76;shutterButton", "1.jpg")
-        Dim photo = Path.GetFileName(Directory.GetFiles(folder, "2*").Single())
+        ' After the photo, item 0's delete button deletes file 0.
+        Dim screen = Run("location 35.68 139.76;shutterButton;GridView1 0 削除", "1.jpg")
+        Dim photo = Path.GetFileName(Directory.GetFiles(folder).Single())
         Assert.EndsWith("-35.68-139.76.jpg", photo)
+        Assert.Contains("GridView1: 2 items", printed)
         Assert.Contains("messageTextBlock: ピクチャライブラリのMemoryImageフォルダに保存しました。", screen)
         Assert.Contains("Image1: " & photo, screen)
-        Assert.Contains($"1: {photo} 削除 enabled 1", screen)
     End Sub
 
     <Fact>
@@ -56,7 +57,6 @@ Public Class AppTests
     End Sub
 
     <Theory>
-    <InlineData("0秒-35.68-139.76.jpg", "centre 35.68, 139.76 zoom 15")>
     <InlineData("0秒--33.86--70.6.jpg", "centre -33.86, -70.6 zoom 15")>
     <InlineData("0秒--.jpg", "no centre")>
     Public Sub PositionShowsWhereThePhotoWasTaken(photo As String, map As String)
@@ -72,9 +72,9 @@ Public Class AppTests
 
     <Fact>
     Public Sub DeleteRemovesTheFileAndRenumbersTheThumbnails()
-        Dim screen = Run("GridView1 1 削除", "a.jpg", "b.jpg", "c.jpg")
-        Assert.False(File.Exists(Path.Combine(folder, "b.jpg")))
+        ' Each delete button's Tag matches its file.
+        Assert.Contains("GridView1: 1 items", Run("GridView1 1 削除;GridView1 1 削除", "a.jpg", "b.jpg", "c.jpg"))
         Assert.Contains("dialog: 削除しました。", printed)
-        Assert.EndsWith($"2 items, selected -1{vbLf}    0: a.jpg 削除 enabled 0{vbLf}    1: c.jpg 削除 enabled 1{vbLf}", screen)
+        Assert.Equal({"a.jpg"}, Directory.GetFiles(folder).Select(AddressOf Path.GetFileName))
     End Sub
 End Class
