@@ -1,4 +1,5 @@
 Imports Windows.ApplicationModel.Activation
+Imports Windows.UI.ApplicationSettings
 Imports Windows.UI.Xaml
 Imports Windows.UI.Xaml.Controls
 
@@ -14,6 +15,9 @@ NotInheritable Class App
         Dim rootFrame As New Frame()
         Window.Current.Content = rootFrame
         rootFrame.Navigate(GetType(MainPage))
+        '設定チャームにプライバシーポリシーを追加
+        AddHandler SettingsPane.GetForCurrentView().CommandsRequested, Sub(sender, args) args.Request.ApplicationCommands.Add(
+            New SettingsCommand("privacyPolicy", "プライバシーポリシー", Sub(command) rootFrame.Navigate(GetType(privacyPolicyPage))))
         Window.Current.Activate()
     End Sub
 End Class

@@ -40,6 +40,7 @@ End Class
 Public Class Window
     Public Shared Property Current As Window
     Public Property Content As UIElement
+    Friend ReadOnly SettingsPane As New ApplicationSettings.SettingsPane
     ' The UI thread's queue.
     Friend ReadOnly Work As New List(Of (Due As DateTime, Run As Action))
 
@@ -90,6 +91,8 @@ Public Class Application
     Private Shared Sub Command(words As String(), element As Object)
         If words(0) = "location" Then
             Geolocator.All.ForEach(Sub(locator) locator.Report(Val(words(1)), Val(words(2))))
+        ElseIf words(0) = "settings" Then
+            Window.Current.SettingsPane.Open(words(1))
         ElseIf element Is Nothing Then
             Console.WriteLine(words(0) & " is not on the screen")
         ElseIf words.Length = 1 AndAlso element.IsEnabled Then

@@ -77,4 +77,11 @@ Public Class AppTests
         Assert.Contains("dialog: 削除しました。", printed)
         Assert.Equal({"a.jpg"}, Directory.GetFiles(folder).Select(AddressOf Path.GetFileName))
     End Sub
+
+    <Fact>
+    Public Sub SettingsOpensThePrivacyPolicy()
+        Dim screen = Run("settings プライバシーポリシー")
+        Dim policy = XElement.Load("PrivacyPolicy.xml")
+        Assert.Equal($"-- privacyPolicyPage{vbLf}titleTextBlock: {policy.<Title>.Value}{vbLf}privacyPolicyTextBlock: {policy.<Contents>.Value}{vbLf}", screen)
+    End Sub
 End Class
