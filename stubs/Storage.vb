@@ -10,16 +10,20 @@ End Enum
 Public Class KnownFolders
     Public Shared ReadOnly Property PicturesLibrary As StorageFolder
         Get
-            Return New StorageFolder With {.Path = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures, Environment.SpecialFolderOption.Create)}
+            Return New StorageFolder(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures, Environment.SpecialFolderOption.Create))
         End Get
     End Property
 End Class
 
 Public Class StorageFolder
-    Public Property Path As String
+    Public ReadOnly Path As String
+
+    Friend Sub New(path As String)
+        Me.Path = path
+    End Sub
 
     Public Function CreateFolderAsync(desiredName As String, options As CreationCollisionOption) As Task(Of StorageFolder)
-        Return Task.FromResult(New StorageFolder With {.Path = Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName})
+        Return Task.FromResult(New StorageFolder(Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName))
     End Function
 
     Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)

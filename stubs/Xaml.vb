@@ -100,7 +100,7 @@ Public Class Application
         ElseIf words.Length = 2 AndAlso words(1) < element.Items.Count Then
             CType(element, GridView).Choose(words(1))
         ElseIf words.Length = 3 Then
-            CType(element.Items(CInt(words(1))).Children, List(Of UIElement)).OfType(Of Button).First(Function(b) b.Content = words(2)).OnClick()
+            CType(element.Items(CInt(words(1))), StackPanel).Children.OfType(Of Button).First(Function(b) b.Content = words(2)).OnClick()
         End If
     End Sub
 
