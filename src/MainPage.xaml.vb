@@ -112,7 +112,9 @@ Public NotInheritable Class MainPage
         myPictureFiles = photoFiles
         For Each photoFile In photoFiles
             Dim saveBmp As New BitmapImage
-            saveBmp.SetSource(Await photoFile.OpenReadAsync())
+            Using photoStream = Await photoFile.OpenReadAsync()
+                saveBmp.SetSource(photoStream)
+            End Using
             Image1.Source = saveBmp
             'サムネールと削除ボタンを追加
             Dim deleteButton As New Button With {.Content = "削除", .Tag = no}
@@ -150,7 +152,9 @@ Public NotInheritable Class MainPage
         saveBmp = New BitmapImage()
         ' Opens the last entry of the folder listing. With 3 files, Index is 3 and item 2 is
         ' shown.
-        saveBmp.SetSource(Await myPictureFiles(Index - 1).OpenReadAsync())
+        Using photoStream = Await myPictureFiles(Index - 1).OpenReadAsync()
+            saveBmp.SetSource(photoStream)
+        End Using
         Image1.Source = saveBmp
         positionButton.IsEnabled = True
     End Sub
@@ -166,13 +170,16 @@ Public NotInheritable Class MainPage
             myPictureFiles = photoFiles
             Dim selectedPic As StorageFile = myPictureFiles.Item(myIndex)
             saveBmp = New BitmapImage()
-            saveBmp.SetSource(Await myPictureFiles(myIndex).OpenReadAsync())
+            Using photoStream = Await myPictureFiles(myIndex).OpenReadAsync()
+                saveBmp.SetSource(photoStream)
+            End Using
             Image1.Source = saveBmp
         End If
     End Sub
 
     'ポジションボタンOnClick
     Private Async Sub positionButton_Click(sender As Object, e As RoutedEventArgs) Handles positionButton.Click
+        If GridView1.SelectedIndex < 0 Then Exit Sub
         myFrame.Visibility = Visibility.Visible
         GridView1.Visibility = Visibility.Collapsed
         Dim SelectPicture As StorageFile

@@ -32,7 +32,6 @@ Public Class SettingsPane
         Return Xaml.Window.Current.SettingsPane
     End Function
 
-    ' The charm opens and the command with that label is invoked.
     Friend Sub Open(label As String)
         Dim args As New SettingsPaneCommandsRequestedEventArgs
         RaiseEvent CommandsRequested(Me, args)

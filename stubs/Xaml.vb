@@ -31,7 +31,6 @@ End Class
 Public Class UIElement
     Public Property Visibility As Visibility
 
-    ' What the screen shows.
     Friend Overridable Function Describe() As String
         Return ""
     End Function
@@ -87,7 +86,6 @@ Public Class Application
         Loop Until line Is Nothing
     End Sub
 
-    ' The commands that README lists.
     Private Shared Sub Command(words As String(), element As Object)
         If words(0) = "location" Then
             Geolocator.All.ForEach(Sub(locator) locator.Report(Val(words(1)), Val(words(2))))
@@ -255,10 +253,8 @@ Public Class BitmapImage
     Friend File As String
 
     Public Sub SetSource(streamSource As FileStream)
-        Using streamSource
-            streamSource.CopyTo(Stream.Null)
-            File = Path.GetFileName(streamSource.Name)
-        End Using
+        streamSource.CopyTo(Stream.Null)
+        File = Path.GetFileName(streamSource.Name)
     End Sub
 End Class
 

@@ -3,7 +3,6 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Each test starts the app, in a new home folder, and types commands at it.
 Public Class AppTests
     Private ReadOnly home As String = Directory.CreateTempSubdirectory().FullName
     Private ReadOnly folder As String = Path.Combine(home, "Pictures", "MemoryImage")
@@ -60,7 +59,8 @@ Public Class AppTests
     <InlineData("0秒--33.86--70.6.jpg", "centre -33.86, -70.6 zoom 15")>
     <InlineData("0秒--.jpg", "no centre")>
     Public Sub PositionShowsWhereThePhotoWasTaken(photo As String, map As String)
-        Assert.Contains("myFrame: BingMapsShowPage" & vbLf & "    myMap: " & map, Run("GridView1 0;positionButton", photo))
+        ' The first click, with no photo chosen, does nothing.
+        Assert.Contains("myFrame: BingMapsShowPage" & vbLf & "    myMap: " & map, Run("positionButton;GridView1 0;positionButton", photo))
     End Sub
 
     <Fact>
