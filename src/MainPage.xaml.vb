@@ -74,10 +74,9 @@ Public NotInheritable Class MainPage
 
     'ムービー開始、終了イベントにフックアップ
     Private Sub MediaElement1_MediaEnded(sender As Object, e As RoutedEventArgs) Handles MediaElement1.MediaEnded
-        Dim nowTimeSpan As New TimeSpan(0, 0, 0)
         messageTextBlock.Text = "ピクチャライブラリのMemoryImageフォルダに保存しました。"
         ' IsLooping is False, so rewinding here makes the next Play start from the beginning.
-        MediaElement1.Position = nowTimeSpan
+        MediaElement1.Position = TimeSpan.Zero
         GridView1.Items.Clear()
         no = 0
         AddPhoto()
