@@ -92,8 +92,7 @@ Public NotInheritable Class MainPage
     Private Async Sub DeleteButton_Click(delSender As Object, delArgs As RoutedEventArgs)
         ' Tag holds an index into myPictureFiles, so it only matches the right file while that
         ' list is unchanged since it was last loaded.
-        Dim tagText As String = CStr(CType(delSender, Button).Tag)
-        Dim deleteIndex As Integer = CInt(tagText)
+        Dim deleteIndex As Integer = CType(delSender, Button).Tag
         Await myPictureFiles(deleteIndex).DeleteAsync()
         Dim dialog As New MessageDialog("削除しました。")
         Await dialog.ShowAsync()
@@ -167,7 +166,6 @@ Public NotInheritable Class MainPage
             ' The folder is listed again so that the index refers to the current files.
             Dim photoFiles = Await outputFolder.GetFilesAsync()
             myPictureFiles = photoFiles
-            Dim selectedPic As StorageFile = myPictureFiles.Item(myIndex)
             saveBmp = New BitmapImage()
             Using photoStream = Await myPictureFiles(myIndex).OpenReadAsync()
                 saveBmp.SetSource(photoStream)
