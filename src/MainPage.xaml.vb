@@ -30,7 +30,7 @@ Public NotInheritable Class MainPage
     Dim myIndex As Integer
     Dim myPictureFiles As IReadOnlyList(Of IStorageFile)
     Dim myMediaCapture As MediaCapture = New MediaCapture()
-    Dim Index As Integer
+    Dim fileCount As Integer
     Dim saveBmp As BitmapImage
     Dim myGeolocator As Geolocator
     Dim myLatitude, myLongitude As String
@@ -146,11 +146,10 @@ Public NotInheritable Class MainPage
         '指定されたフォルダ内のファイル一覧を取得
         Dim files = Await outputFolder.GetFilesAsync()
         myPictureFiles = files
-        Index = myPictureFiles.Count
+        fileCount = myPictureFiles.Count
         saveBmp = New BitmapImage()
-        ' Opens the last entry of the folder listing. With 3 files, Index is 3 and item 2 is
-        ' shown.
-        Using photoStream = Await myPictureFiles(Index - 1).OpenReadAsync()
+        ' Opens the last entry of the folder listing.
+        Using photoStream = Await myPictureFiles(fileCount - 1).OpenReadAsync()
             saveBmp.SetSource(photoStream)
         End Using
         Image1.Source = saveBmp
