@@ -9,15 +9,12 @@ Partial Public NotInheritable Class privacyPolicyPage
     End Sub
 
     Protected Overrides Sub OnNavigatedTo(e As NavigationEventArgs)
-        Dim xelemGotten As XElement = XElement.Load("PrivacyPolicy.xml")
+        Dim policyElement As XElement = XElement.Load("PrivacyPolicy.xml")
 
         ' Value reads only the first Title element found.
-        titleTextBlock.Text = (From e1 In xelemGotten.Descendants("Title")
-                                      Select e1).Value
+        titleTextBlock.Text = policyElement.Descendants("Title").Value
 
-        Dim xElemsGotten = From e1 In xelemGotten.Descendants("Contents") Select e1
-
-        For Each contentsElem In xElemsGotten
+        For Each contentsElem In policyElement.Descendants("Contents")
             ' Each pass overwrites the text, so only the last Contents element stays shown.
             privacyPolicyTextBlock.Text = contentsElem.Value
         Next
