@@ -144,8 +144,7 @@ Public NotInheritable Class MainPage
         'キャプチャ要求
         Await myMediaCapture.CapturePhotoToStorageFileAsync(properties, file)
         '指定されたフォルダ内のファイル一覧を取得
-        Dim files = Await outputFolder.GetFilesAsync()
-        myPictureFiles = files
+        myPictureFiles = Await outputFolder.GetFilesAsync()
         fileCount = myPictureFiles.Count
         saveBmp = New BitmapImage()
         ' Opens the last entry of the folder listing.
@@ -163,8 +162,7 @@ Public NotInheritable Class MainPage
             Dim photosFolder As StorageFolder = Windows.Storage.KnownFolders.PicturesLibrary
             Dim outputFolder = Await photosFolder.CreateFolderAsync("MemoryImage", CreationCollisionOption.OpenIfExists)
             ' The folder is listed again so that the index refers to the current files.
-            Dim photoFiles = Await outputFolder.GetFilesAsync()
-            myPictureFiles = photoFiles
+            myPictureFiles = Await outputFolder.GetFilesAsync()
             saveBmp = New BitmapImage()
             Using photoStream = Await myPictureFiles(myIndex).OpenReadAsync()
                 saveBmp.SetSource(photoStream)
