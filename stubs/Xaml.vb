@@ -1,4 +1,5 @@
 ' Stand-in for Windows' XAML host and controls: Application.Start runs typed commands and prints the screen.
+Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
@@ -205,9 +206,14 @@ End Class
 
 Public Class GridView
     Inherits UIElement
-    Public ReadOnly Property Items As New List(Of Object)
+    Public ReadOnly Property Items As New ObservableCollection(Of Object)
     Public Property SelectedIndex As Integer = -1
     Public Event SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+
+    ' Clearing the items clears the selection.
+    Public Sub New()
+        AddHandler Items.CollectionChanged, Sub() If Items.Count = 0 AndAlso SelectedIndex >= 0 Then Choose(-1)
+    End Sub
 
     Friend Sub Choose(index As Integer)
         SelectedIndex = index
